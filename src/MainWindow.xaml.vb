@@ -14,7 +14,7 @@ Public Class MainWindow
         'ChannelURIテキストファイルの中身を取得（ダウンロード）する
         Dim webCilent As New WebClient
         AddHandler webCilent.DownloadStringCompleted, AddressOf DownloadStringCompleted
-        webCilent.DownloadStringAsync(New Uri("http://server.example/TileNotification_NET/SaveData/channelUri.txt", UriKind.Absolute))
+        webCilent.DownloadStringAsync(New Uri(ConfigurationManager.AppSettings("ChannelUriFile"), UriKind.Absolute))
 
         '画像ファイルのパスを取得する
         Dim xmlDoc As XElement = XElement.Load("ImageInfo.xml")
