@@ -89,6 +89,9 @@ Public Class MainWindow
                 Dim sendDataStream As Stream = request.GetRequestStream()
                 sendDataStream.Write(data, 0, data.Length)
                 sendDataStream.Close()
+
+                ' Reading the response releases the connection; an error status raises a WebException.
+                request.GetResponse().Close()
             End If
 
         Catch ex As Exception
