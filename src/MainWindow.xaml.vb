@@ -12,9 +12,9 @@ Public Class MainWindow
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
         'ChannelURIテキストファイルの中身を取得（ダウンロード）する
-        Dim webCilent As New WebClient
-        AddHandler webCilent.DownloadStringCompleted, AddressOf DownloadStringCompleted
-        webCilent.DownloadStringAsync(New Uri(ConfigurationManager.AppSettings("ChannelUriFile"), UriKind.Absolute))
+        Dim webClient As New WebClient
+        AddHandler webClient.DownloadStringCompleted, AddressOf DownloadStringCompleted
+        webClient.DownloadStringAsync(New Uri(ConfigurationManager.AppSettings("ChannelUriFile"), UriKind.Absolute))
 
         '画像ファイルのパスを取得する
         Dim xmlDoc As XElement = XElement.Load("ImageInfo.xml")
