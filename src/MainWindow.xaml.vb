@@ -41,13 +41,10 @@ Public Class MainWindow
 
     Private Sub ListBox1_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles ListBox1.SelectionChanged
 
-        Dim tmp As String = String.Empty
-
-        tmp = DirectCast(ListBox1.SelectedItem, ImageInfo).画像名
+        Dim imagePath As String = DirectCast(ListBox1.SelectedItem, ImageInfo).画像名
         ' Drops the 6-character "Image/" prefix added on load. For example, "Image/a.png" (length
         ' 11) keeps its last 5 characters, "a.png".
-        Dim tmpLen As Integer = Len(tmp) - 6
-        ImageName = Right(tmp, tmpLen)
+        ImageName = Right(imagePath, Len(imagePath) - 6)
 
     End Sub
 
